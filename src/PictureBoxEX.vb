@@ -22,7 +22,6 @@ Public Class PictureBoxEX
             ' The control's offset inside SliderBG picks the matching part of the background, so
             ' the control blends with what lies behind it.
             e.Graphics.DrawImage(saveimage(Me.Width, Me.Height, Me.Left - Slider.SliderBG.Left, Me.Top - Slider.SliderBG.Top), 0, 0)
-            e.Graphics.Dispose()
         End If
     End Sub
 

@@ -345,10 +345,10 @@ Public Class Slider
         Dim asslvl As Integer
         Dim abatlvl As Integer
         Dim regpath As String = "system\state\phone"
-        itemname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name")
+        itemname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name").TrimEnd(Chr(0))
         ' An empty value or "0" keeps the last known carrier name. Trailing NUL characters from
         ' the registry string are removed.
-        If (itemname <> "") And (itemname <> "0") Then carriername = itemname.TrimEnd(Chr(0))
+        If (itemname <> "") And (itemname <> "0") Then carriername = itemname
         ' The text bars repaint only when their text changed. The prev values are updated after
         ' these comparisons, not before.
         If (thetime <> prevtime) Or (thedate <> prevdate) Then MidBar.Refresh()
