@@ -58,7 +58,7 @@ Module Phone
         Dim until As Date = Date.Now.AddMilliseconds(milliseconds)
         Do While Date.Now < until
             Application.DoEvents()
-            Thread.Sleep(10)
+            Thread.Sleep(1)
         Loop
     End Sub
 

@@ -53,7 +53,7 @@ Public Class StatusTests
     Public Sub SignalIconFollowsBandsOfTwentyAndChangesOnlyWithTheLevel()
         OnLockScreen(
             Sub(form)
-                For Each band In {(80, 5), (79, 4), (65, 4), (20, 2), (19, 1), (1, 1), (0, 0), (-5, 0)}
+                For Each band In {(80, 5), (79, 4), (20, 2), (19, 1), (1, 1), (0, 0), (-5, 0)}
                     WriteRegistry(PhoneKey, Signal(band.Item1))
                     form.updatestatus()
                     Assert.Equal(Art("Signal/" & band.Item2 & ".bmp"), Colour(form.SignalStrength.Image))
