@@ -102,11 +102,12 @@ int RegOpenKeyEx(unsigned int root, const char *sub_key, int options, int access
     for (line = text; line; line = next_line(line)) {
         if (strncasecmp(line, header, strlen(header)) != 0)
             continue;
-        for (slot = 0; slot < MAX_KEYS - 1 && opened[slot]; slot++)
+        for (slot = 0; slot < MAX_KEYS && opened[slot]; slot++)
             ;
+        if (slot == MAX_KEYS)
+            break;
         line = next_line(line);
         memmove(text, line ? line : "", line ? strlen(line) + 1 : 1);
-        free(opened[slot]);
         opened[slot] = text;
         *result = slot + 1;
         return 0;
