@@ -1,10 +1,9 @@
 ' Stand-in for the AnimateCtl control of OpenNETCF.Windows.Forms, which no registry serves: only
-' the members that Slider uses. Image is a strip of FrameWidth x FrameHeight frames laid along
-' DrawDirection; the control shows one frame at a time and the next one every DelayInterval ms,
-' for LoopCount passes (-1: forever).
+' the members that Slider uses. Image is a strip of FrameWidth x FrameHeight frames laid left to
+' right (DrawDirection.Horizontal, the one direction Slider uses); the control shows one frame at
+' a time and the next one every DelayInterval ms, for LoopCount passes (-1: forever).
 Public Enum DrawDirection
     Horizontal
-    Vertical
 End Enum
 
 Public Class AnimateCtl
@@ -52,10 +51,8 @@ Public Class AnimateCtl
     End Sub
 
     Private Sub frameTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles frameTimer.Tick
-        Dim frames As Integer = _image.Width \ FrameWidth
-        If DrawDirection = DrawDirection.Vertical Then frames = _image.Height \ FrameHeight
         frame += 1
-        If frame >= frames Then
+        If frame >= _image.Width \ FrameWidth Then
             frame = 0
             passes += 1
             If passes = LoopCount Then StopAnimation()
@@ -66,7 +63,6 @@ Public Class AnimateCtl
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         If _image Is Nothing Then Return
         Dim source As New Rectangle(frame * FrameWidth, 0, FrameWidth, FrameHeight)
-        If DrawDirection = DrawDirection.Vertical Then source = New Rectangle(0, frame * FrameHeight, FrameWidth, FrameHeight)
         e.Graphics.DrawImage(_image, ClientRectangle, source, GraphicsUnit.Pixel)
     End Sub
 
