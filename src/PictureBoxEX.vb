@@ -12,7 +12,7 @@ Public Class PictureBoxEX
             ia.SetColorKey(Color.FromArgb(255, 0, 255), Color.FromArgb(255, 0, 255))
             e.Graphics.DrawImage(Me.Image, Me.ClientRectangle, 0, 0, Image.Width, Image.Height, GraphicsUnit.Pixel, ia)
 
-            e.Graphics.Dispose()
+            ia.Dispose()
         End If
     End Sub
 
@@ -21,7 +21,9 @@ Public Class PictureBoxEX
         If Slider.appclosing = False Then
             ' The control's offset inside SliderBG picks the matching part of the background, so
             ' the control blends with what lies behind it.
-            e.Graphics.DrawImage(saveimage(Me.Width, Me.Height, Me.Left - Slider.SliderBG.Left, Me.Top - Slider.SliderBG.Top), 0, 0)
+            Using crop As Bitmap = saveimage(Me.Width, Me.Height, Me.Left - Slider.SliderBG.Left, Me.Top - Slider.SliderBG.Top)
+                e.Graphics.DrawImage(crop, 0, 0)
+            End Using
         End If
     End Sub
 
@@ -50,6 +52,9 @@ Public Class PictureBoxEX
         ' scaling.
         g.DrawImage(im, New Rectangle(0, 0, im2.Width, im2.Height), locationx, locationy, im2.Width, im2.Height, GraphicsUnit.Pixel, ia)
         g.Dispose()
+        temp.Dispose()
+        im.Dispose()
+        ia.Dispose()
         Return im2
     End Function
 

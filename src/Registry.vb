@@ -17,14 +17,14 @@ Public Class Registry
 
     ''' <summary>
     ''' Returns an empty string when the key or value is missing or any error occurs; bytes are
-    ''' decoded as UTF-16.
+    ''' decoded as UTF-16, less the terminating NULs that the stored size counts.
     ''' </summary>
     Public Shared Function GetString(ByVal rootKey As RootKey, ByVal keyName As String, ByVal valueName As String) As String
         Dim result As String = ""
         Try
             Dim data As Byte() = GetValue(rootKey, keyName, valueName)
             If Not data Is Nothing Then
-                result = Encoding.Unicode.GetString(data, 0, data.Length)
+                result = Encoding.Unicode.GetString(data, 0, data.Length).TrimEnd(Chr(0))
             End If
 
         Catch

@@ -91,8 +91,10 @@ Public Class Slider
                     theDateArea.Y -= 7
                     ' The time is centred and the date is bottom-aligned in the same rectangle.
                     ' The small upward offsets nudge both lines up.
-                    e.Graphics.DrawString(thetime, New Font("Helvetica LT Light", 41, FontStyle.Regular), whitebrush, theArea, format)
-                    e.Graphics.DrawString(thedate, New Font("Helvetica LT Light", 7.9, FontStyle.Regular), datebrush, theDateArea, format2)
+                    Using timefont As New Font("Helvetica LT Light", 41, FontStyle.Regular), datefont As New Font("Helvetica LT Light", 7.9, FontStyle.Regular)
+                        e.Graphics.DrawString(thetime, timefont, whitebrush, theArea, format)
+                        e.Graphics.DrawString(thedate, datefont, datebrush, theDateArea, format2)
+                    End Using
                 End Using
             End Using
         End Using
@@ -106,7 +108,9 @@ Public Class Slider
                 format.LineAlignment = StringAlignment.Center
                 Dim theArea As Rectangle = TopLock.ClientRectangle
                 theArea.Y += 2
-                e.Graphics.DrawString(carriername, New Font("Arial", 7.5, FontStyle.Bold), whitebrush, theArea, format)
+                Using carrierfont As New Font("Arial", 7.5, FontStyle.Bold)
+                    e.Graphics.DrawString(carriername, carrierfont, whitebrush, theArea, format)
+                End Using
             End Using
         End Using
     End Sub
@@ -195,11 +199,12 @@ Public Class Slider
         thegraphics.DrawImage(SlideAni.Image, Me.ClientRectangle, _
                             SlideAni.Bounds, System.Drawing.GraphicsUnit.Pixel)
         e.Graphics.DrawImage(aBitmap, 0, 0, Me.ClientRectangle, System.Drawing.GraphicsUnit.Pixel)
+        thegraphics.Dispose()
+        aBitmap.Dispose()
         'Here we redraw the items that we have made on the image as they are not affected in the thegraphics
         TopLock.Refresh()
         MidBar.Refresh()
         MyBase.OnPaint(e)
-        e.Graphics.Dispose()
     End Sub
 
     Private Sub SliderButton_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -345,10 +350,10 @@ Public Class Slider
         Dim asslvl As Integer
         Dim abatlvl As Integer
         Dim regpath As String = "system\state\phone"
-        itemname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name").TrimEnd(Chr(0))
+        itemname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name")
         ' An empty value or "0" keeps the last known carrier name. Trailing NUL characters from
         ' the registry string are removed.
-        If (itemname <> "") And (itemname <> "0") Then carriername = itemname
+        If (itemname <> "") And (itemname <> "0") Then carriername = itemname.TrimEnd(Chr(0))
         ' The text bars repaint only when their text changed. The prev values are updated after
         ' these comparisons, not before.
         If (thetime <> prevtime) Or (thedate <> prevdate) Then MidBar.Refresh()
@@ -431,9 +436,13 @@ Public Class Slider
                 Batteryimg = New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Battery" & backslashes & "0.bmp")
         End Select
         ' The icons are swapped only when a level changes. The prev values start at -1, so the
-        ' first call always sets both.
-        If (abatlvl <> prevps) Then Me.BatteryStatus.Image = Batteryimg
-        If (asslvl <> prevss) Then Me.SignalStrength.Image = Signalimg
+        ' first call always sets both. The picture that is not shown afterwards is disposed.
+        Dim droppedbattery As Image = Batteryimg
+        Dim droppedsignal As Image = Signalimg
+        If (abatlvl <> prevps) Then droppedbattery = Me.BatteryStatus.Image : Me.BatteryStatus.Image = Batteryimg
+        If (asslvl <> prevss) Then droppedsignal = Me.SignalStrength.Image : Me.SignalStrength.Image = Signalimg
+        If Not droppedbattery Is Nothing Then droppedbattery.Dispose()
+        If Not droppedsignal Is Nothing Then droppedsignal.Dispose()
         prevps = abatlvl
         prevss = asslvl
     End Sub

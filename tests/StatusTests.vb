@@ -99,7 +99,7 @@ Public Class StatusTests
     Public Sub RegistryReadsStringsAndIntsAndGivesDefaultsWhenMissing()
         WriteRegistry(PhoneKey, Carrier("Carrier One"), Signal(65))
         Dim machine As Registry.RootKey = Registry.RootKey.LocalMachine
-        Assert.Equal("Carrier One" & Chr(0), Registry.GetString(machine, "system\state\phone", "Current Operator Name"))
+        Assert.Equal("Carrier One", Registry.GetString(machine, "system\state\phone", "Current Operator Name"))
         Assert.Equal(65, Registry.GetInt(machine, "system\state\phone", "Signal Strength Raw"))
         Assert.Equal("", Registry.GetString(machine, "system\state\phone", "Missing"))
         Assert.Equal(0, Registry.GetInt(machine, "system\state\phone", "Missing"))
