@@ -347,8 +347,8 @@ Public Class Slider
         thedate = DateTime.Now.ToString("dddd, MMMM d")
         ' We use these INT's when we need them
         Dim itemname As String
-        Dim asslvl As Integer
-        Dim abatlvl As Integer
+        Dim signallvl As Integer
+        Dim batterylvl As Integer
         Dim regpath As String = "system\state\phone"
         itemname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name")
         ' An empty value or "0" keeps the last known carrier name. Trailing NUL characters from
@@ -362,11 +362,11 @@ Public Class Slider
         prevtime = thetime
         prevdate = thedate
         prevcarriername = carriername
-        asslvl = Registry.GetInt(Registry.RootKey.LocalMachine, regpath, "Signal Strength Raw")
+        signallvl = Registry.GetInt(Registry.RootKey.LocalMachine, regpath, "Signal Strength Raw")
         Dim Signalimg As Bitmap
         ' The raw signal value is split into bands of 20: 65 selects 4.bmp, and anything at or
         ' below 0 selects 0.bmp.
-        Select Case asslvl
+        Select Case signallvl
             Case Is >= 80
                 Signalimg = New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Signal" & backslashes & "5.bmp")
             Case Is >= 60
@@ -383,15 +383,15 @@ Public Class Slider
         Dim Batteryimg As Bitmap
         Try
             powerstatus = New OpenNETCF.Windows.Forms.BatteryLife
-            abatlvl = powerstatus.PowerStatus.BatteryLifePercent
+            batterylvl = powerstatus.PowerStatus.BatteryLifePercent
         Catch e As Exception
-            abatlvl = 0
+            batterylvl = 0
         End Try
 
 
         ' Bands are 5 percent wide and 99 or more counts as full: 72 selects 70.bmp and 3 selects
         ' 0.bmp.
-        Select Case abatlvl
+        Select Case batterylvl
             Case Is >= 99
                 Batteryimg = New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Battery" & backslashes & "100.bmp")
             Case Is >= 95
@@ -439,12 +439,12 @@ Public Class Slider
         ' first call always sets both. The picture that is not shown afterwards is disposed.
         Dim droppedbattery As Image = Batteryimg
         Dim droppedsignal As Image = Signalimg
-        If (abatlvl <> prevps) Then droppedbattery = Me.BatteryStatus.Image : Me.BatteryStatus.Image = Batteryimg
-        If (asslvl <> prevss) Then droppedsignal = Me.SignalStrength.Image : Me.SignalStrength.Image = Signalimg
+        If (batterylvl <> prevps) Then droppedbattery = Me.BatteryStatus.Image : Me.BatteryStatus.Image = Batteryimg
+        If (signallvl <> prevss) Then droppedsignal = Me.SignalStrength.Image : Me.SignalStrength.Image = Signalimg
         If Not droppedbattery Is Nothing Then droppedbattery.Dispose()
         If Not droppedsignal Is Nothing Then droppedsignal.Dispose()
-        prevps = abatlvl
-        prevss = asslvl
+        prevps = batterylvl
+        prevss = signallvl
     End Sub
 
     Private Sub Clock_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Clock.Tick
