@@ -21,41 +21,41 @@ Public Class PictureBoxEX
         If Slider.appclosing = False Then
             ' The control's offset inside SliderBG picks the matching part of the background, so
             ' the control blends with what lies behind it.
-            Using crop As Bitmap = saveimage(Me.Width, Me.Height, Me.Left - Slider.SliderBG.Left, Me.Top - Slider.SliderBG.Top)
+            Using crop As Bitmap = cropbackground(Me.Width, Me.Height, Me.Left - Slider.SliderBG.Left, Me.Top - Slider.SliderBG.Top)
                 e.Graphics.DrawImage(crop, 0, 0)
             End Using
         End If
     End Sub
 
-    Public Function saveimage(ByVal width As Integer, ByVal height As Integer, ByVal locationx As Integer, ByVal locationy As Integer) As Bitmap
+    Public Function cropbackground(ByVal width As Integer, ByVal height As Integer, ByVal locationx As Integer, ByVal locationy As Integer) As Bitmap
 
         Dim ia As New Imaging.ImageAttributes
 
-        Dim im1 As Bitmap = Slider.sbgimg
+        Dim source As Bitmap = Slider.sbgimg
 
         ' The background is scaled to half size first, e.g. 480x640 becomes 240x320, so crop
         ' offsets are read in that half-size space.
-        Dim im As New Bitmap(CInt(0.5F * im1.Width), CInt(0.5F * im1.Height))
+        Dim halfsize As New Bitmap(CInt(0.5F * source.Width), CInt(0.5F * source.Height))
 
-        Dim temp As Graphics
+        Dim halfsizegraphics As Graphics
 
-        temp = Graphics.FromImage(im)
+        halfsizegraphics = Graphics.FromImage(halfsize)
 
-        temp.DrawImage(im1, New Rectangle(0, 0, im.Width, im.Height), 0, 0, im1.Width, im1.Height, GraphicsUnit.Pixel, ia)
+        halfsizegraphics.DrawImage(source, New Rectangle(0, 0, halfsize.Width, halfsize.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel, ia)
 
 
-        Dim im2 As Bitmap
-        im2 = New Bitmap(width, height)
-        Dim g As Graphics
-        g = Graphics.FromImage(im2)
+        Dim crop As Bitmap
+        crop = New Bitmap(width, height)
+        Dim cropgraphics As Graphics
+        cropgraphics = Graphics.FromImage(crop)
         ' Copies a width-by-height region starting at locationx, locationy, one to one with no
         ' scaling.
-        g.DrawImage(im, New Rectangle(0, 0, im2.Width, im2.Height), locationx, locationy, im2.Width, im2.Height, GraphicsUnit.Pixel, ia)
-        g.Dispose()
-        temp.Dispose()
-        im.Dispose()
+        cropgraphics.DrawImage(halfsize, New Rectangle(0, 0, crop.Width, crop.Height), locationx, locationy, crop.Width, crop.Height, GraphicsUnit.Pixel, ia)
+        cropgraphics.Dispose()
+        halfsizegraphics.Dispose()
+        halfsize.Dispose()
         ia.Dispose()
-        Return im2
+        Return crop
     End Function
 
 End Class
