@@ -77,14 +77,14 @@ Public Class Slider
 
     Public Sub MidBar_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         If (appclosing = True) Then Exit Sub
-        ' Use a used SolidBrush to draw inside the MidBar Control
+        ' Draw inside the MidBar Control with SolidBrushes in Using blocks
         Using whitebrush As New SolidBrush(Color.White), datebrush As New SolidBrush(Color.FromArgb(187, 201, 181))
-            Using format As New StringFormat()
-                Using format2 As New StringFormat()
-                    format.Alignment = StringAlignment.Center
-                    format.LineAlignment = StringAlignment.Center
-                    format2.Alignment = StringAlignment.Center
-                    format2.LineAlignment = StringAlignment.Far
+            Using timeformat As New StringFormat()
+                Using dateformat As New StringFormat()
+                    timeformat.Alignment = StringAlignment.Center
+                    timeformat.LineAlignment = StringAlignment.Center
+                    dateformat.Alignment = StringAlignment.Center
+                    dateformat.LineAlignment = StringAlignment.Far
                     Dim theArea As Rectangle = MidBar.ClientRectangle
                     Dim theDateArea As Rectangle = MidBar.ClientRectangle
                     theArea.Y -= 8
@@ -92,8 +92,8 @@ Public Class Slider
                     ' The time is centred and the date is bottom-aligned in the same rectangle.
                     ' The small upward offsets nudge both lines up.
                     Using timefont As New Font("Helvetica LT Light", 41, FontStyle.Regular), datefont As New Font("Helvetica LT Light", 7.9, FontStyle.Regular)
-                        e.Graphics.DrawString(thetime, timefont, whitebrush, theArea, format)
-                        e.Graphics.DrawString(thedate, datefont, datebrush, theDateArea, format2)
+                        e.Graphics.DrawString(thetime, timefont, whitebrush, theArea, timeformat)
+                        e.Graphics.DrawString(thedate, datefont, datebrush, theDateArea, dateformat)
                     End Using
                 End Using
             End Using
@@ -101,7 +101,7 @@ Public Class Slider
     End Sub
     Public Sub TopLock_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         If (appclosing = True) Then Exit Sub
-        ' Use a used SolidBrush to draw inside the toplock Control
+        ' Draw inside the toplock Control with a SolidBrush in a Using block
         Using whitebrush As New SolidBrush(Color.White)
             Using format As New StringFormat()
                 format.Alignment = StringAlignment.Near
