@@ -331,8 +331,8 @@ Public Class Slider
         If hwnd = IntPtr.Zero Then
             Return
         End If
-        ' 1 shows the window and 0 hides it. IIf returns Object, so it is converted to Integer.
-        ShowWindow(hwnd, CType(IIf(enabled, 1, 0), Integer))
+        ' 1 shows the window and 0 hides it.
+        ShowWindow(hwnd, If(enabled, 1, 0))
         ' and we can simply enable/disable the window
         EnableWindow(hwnd, enabled)
     End Sub
