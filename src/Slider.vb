@@ -148,9 +148,9 @@ Public Class Slider
                     ElseIf (SliderButton.Left < (SliderBG.Left + 1)) Then
                         SliderButton.Left = SliderBG.Left + 1
                     Else
-                        ' This reduces to pointer X minus the grab offset, so the handle keeps its
-                        ' place under the finger; pointer at 60 with offset 20 puts Left at 40.
-                        SliderButton.Left = System.Windows.Forms.Control.MousePosition.X - SliderButton.Left + (SliderButton.Left - moveslider)
+                        ' Pointer X minus the grab offset keeps the handle in its place under the
+                        ' finger; pointer at 60 with offset 20 puts Left at 40.
+                        SliderButton.Left = System.Windows.Forms.Control.MousePosition.X - moveslider
                     End If
                 End If
             Else
@@ -168,7 +168,7 @@ Public Class Slider
                     ElseIf (SliderButton.Left < (SliderBG.Left + 1)) Then
                         SliderButton.Left = SliderBG.Left + 1
                     Else
-                        SliderButton.Left = System.Windows.Forms.Control.MousePosition.X - SliderButton.Left + (SliderButton.Left - moveslider)
+                        SliderButton.Left = System.Windows.Forms.Control.MousePosition.X - moveslider
                     End If
                 Else
                     ' Once the handle's left edge passes the track's left edge, it is pinned at
