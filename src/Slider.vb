@@ -275,9 +275,6 @@ Public Class Slider
         End Get
     End Property
     Private Sub Slider_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If (Me Is Nothing) Then
-            Throw New ArgumentNullException()
-        End If
         ' Must happen before Hwnd is read below, because Hwnd dereferences mainForm.
         mainForm = Me
         ' If VGA is enabled then you will need to reposition your app, 
