@@ -1,4 +1,4 @@
-''' <summary>Jobs 7 to 11 and 14: the handle, the slide to unlock and the hint.</summary>
+''' <summary>The handle, the slide to unlock and the hint.</summary>
 Public Class SlideTests
     Private Shared Function Handle(ByVal form As Global.Slider.Slider) As PictureBoxEX
         Return CType(Member(form, "SliderButton"), PictureBoxEX)

@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 6, 12 and 13: the lock screen opens and shows the phone's status.</summary>
+''' <summary>The lock screen opens and shows the phone's status.</summary>
 Public Class StatusTests
     Private Shared Function Carrier(ByVal name As String) As String
         Return """Current Operator Name""=""" & name & """"
