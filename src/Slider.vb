@@ -292,8 +292,8 @@ Public Class Slider
             End If
         End If
         ' Set up all of our bitmaps
-        Dim aBitmap As New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Res" & backslashes & "wallpaper.jpg")
-        Me.Background.Image = aBitmap
+        Dim wallpaperimg As New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Res" & backslashes & "wallpaper.jpg")
+        Me.Background.Image = wallpaperimg
         Dim animimg As New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Res" & backslashes & "slideanis.bmp")
         Dim arrowimg As New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Res" & backslashes & "arrow.bmp")
         Me.sbgimg = New Bitmap(GetAppPath() & backslashes & "GFX" & backslashes & "Res" & backslashes & "slide.bmp")
@@ -343,14 +343,14 @@ Public Class Slider
         End If
         thedate = DateTime.Now.ToString("dddd, MMMM d")
         ' We use these INT's when we need them
-        Dim itemname As String
+        Dim operatorname As String
         Dim signallvl As Integer
         Dim batterylvl As Integer
         Dim regpath As String = "system\state\phone"
-        itemname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name")
+        operatorname = Registry.GetString(Registry.RootKey.LocalMachine, regpath, "Current Operator Name")
         ' An empty value or "0" keeps the last known carrier name. Trailing NUL characters from
         ' the registry string are removed.
-        If (itemname <> "") And (itemname <> "0") Then carriername = itemname.TrimEnd(Chr(0))
+        If (operatorname <> "") And (operatorname <> "0") Then carriername = operatorname.TrimEnd(Chr(0))
         ' The text bars repaint only when their text changed. The prev values are updated after
         ' these comparisons, not before.
         If (thetime <> prevtime) Or (thedate <> prevdate) Then MidBar.Refresh()
